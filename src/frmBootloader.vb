@@ -42,6 +42,7 @@ Public Class frmBootloader
     End Sub
     Private Sub Run_cyfwprog()
         RunConsoleProgram(ConsoleProgramLocation, "FW_LOAD," & target_device & "," & fw_img_file_path)
+        programming_time_ready = True
     End Sub
     Private Sub Cmd_EEPROM_Click(sender As Object, e As EventArgs) Handles Cmd_EEPROM.Click
         estimated_programming_time = programming_time_default_EEPROM

@@ -80,6 +80,7 @@ Public Class frmMain
         Setup.RunConsoleProgram(Setup.ConsoleProgramLocation, "FW_UPGRADE" & "," & DUT_selection_info & "," & fw_img_file_path)
         ' Only this exact reply counts as success. Any other text stops the progress display.
         If latest_info <> "Upgrade completed." Then exit_immediate = True
+        programming_time_ready = True
     End Sub
 
     Private Sub Upgrade_Common_Algorithm(file_loc As String)
