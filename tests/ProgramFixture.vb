@@ -17,7 +17,7 @@ Public Class ProgramFixture
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "fx3-tests-" & Guid.NewGuid().ToString("N"))
     ''' <summary>What the stand-in units received (their standard error).</summary>
     Public ReadOnly UnitLog As New StringWriter
-    Public ReadOnly Main As frmMain
+    Public Main As frmMain
     ''' <summary>The log as the start left it.</summary>
     Public ReadOnly StartLog As String
     Private ReadOnly ui_thread As Thread
@@ -29,14 +29,16 @@ Public Class ProgramFixture
         Environment.SetEnvironmentVariable("FX3_INSTALL_PATH", Nothing)
         SetBench(Units)
         Console.SetError(TextWriter.Synchronized(UnitLog))
-        ui_thread = New Thread(Sub() GetType(frmMain).Assembly.EntryPoint.Invoke(Nothing, {New String() {}}))
+        Dim shown As New ManualResetEvent(False)
+        ui_thread = New Thread(Sub()
+                                   ' The main form that the program's start shows: this thread's default instance.
+                                   Main = FX3_FW_Upgrade.My.MyProject.Forms.frmMain
+                                   AddHandler Main.Shown, Sub() shown.Set()
+                                   GetType(frmMain).Assembly.EntryPoint.Invoke(Nothing, {New String() {}})
+                               End Sub)
         ui_thread.SetApartmentState(ApartmentState.STA)
         ui_thread.Start()
-        Dim until = Now.AddSeconds(60)
-        Do Until Main IsNot Nothing AndAlso Main.Visible OrElse Now > until
-            Thread.Sleep(100)
-            Main = Application.OpenForms.OfType(Of frmMain)().FirstOrDefault()
-        Loop
+        shown.WaitOne(60000)
         StartLog = Log()
     End Sub
 
