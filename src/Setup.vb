@@ -62,12 +62,12 @@ Module Setup
         End If
         Dim info As New ProcessStartInfo(location, dq_str(command)) With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .CreateNoWindow = True}
-        Using console = Process.Start(info)
-            Dim output = console.StandardOutput.ReadToEndAsync()
+        Using console_process = Process.Start(info)
+            Dim output = console_process.StandardOutput.ReadToEndAsync()
             Do Until output.IsCompleted
                 Wait(0.05)
             Loop
-            console.WaitForExit()
+            console_process.WaitForExit()
             latest_info2 = output.Result
         End Using
         Dim lines = latest_info2.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)

@@ -27,7 +27,8 @@ Module Commands
             Case "MODEL_MATCH"
                 Out(Model(fields(1)))
             Case "MODEL_MATCH_FWID"
-                Out("model_match_fwid_status = " & CStr(Tag(fields(2), 2) <> "" AndAlso UCase(Tag(fields(2), 2)) = UCase(Model(fields(1)))))
+                Dim image_model = Tag(fields(2), 2)
+                Out("model_match_fwid_status = " & CStr(image_model <> "" AndAlso UCase(image_model) = UCase(Model(fields(1)))))
             Case "FW_UPGRADE"
                 Simulate(fields(2), fields(1), Bench.Unit(fields(1)) IsNot Nothing, "Upgrade completed.")
             Case "FW_LOAD"
