@@ -64,12 +64,13 @@ Module Commands
 
     ''' <summary>A few seconds of simulated programming, then the result.</summary>
     Private Sub Simulate(image As String, target As String, present As Boolean, done As String)
-        If Not Signed(image) OrElse Tag(image, 1) = "" Then
+        Dim fwid = Tag(image, 1)
+        If Not Signed(image) OrElse fwid = "" Then
             Out("Failed: " & image & " is not a valid image.")
         ElseIf Not present Then
             Out("Failed: " & target & " is not connected.")
         Else
-            Out("Writing " & Tag(image, 1) & " to " & target)
+            Out("Writing " & fwid & " to " & target)
             For block = 1 To 3
                 Threading.Thread.Sleep(1000)
                 Out("Block " & block & " of 3 written")
