@@ -16,6 +16,7 @@ Public Class frmBootloader
         ' running.
         Comm_Btn_Ctrl(False)
         programming_time_ready = False
+        exit_immediate = False
 
         If target_device <> "RAM" Then
             ' Parallel.Invoke returns only after both ThreadProcSafe and the load finish; RAM

@@ -128,9 +128,11 @@ Public Class frmMain
                     End If
                 End If
 
-                ' Reset before every run, so that a flag left set by an earlier run cannot end the
-                ' progress loop on its first step.
+                ' Reset before every run, and before either action starts, so that a flag left set by
+                ' an earlier run cannot end the progress loop on its first step, and a halt that
+                ' Run_cyfwprog sets at once is not lost.
                 programming_time_ready = False
+                exit_immediate = False
                 delay_cosmetic = 1
                 Dim tC As List(Of Action) = New List(Of Action)
                 tC.Add(AddressOf ThreadProcSafe)
@@ -479,7 +481,6 @@ err_ex:
     End Sub
 
     Public Sub ThreadProcSafe()
-        exit_immediate = False
         Wait(delay_cosmetic)
         Common_Update("Writing codes to " & target_device & "...")
         Common_Update("Do not disconnect USB cable.")
