@@ -184,6 +184,7 @@ Public Class frmMain
         find_DUT_status = False
         If CB_BootloaderMode.Checked = False Then
             ListBox_DUT.Items.Clear()
+            Close_instrument_session()
             ioMgr = New Ivi.Visa.Interop.ResourceManager
             instrument = New Ivi.Visa.Interop.FormattedIO488
             Dim viName = ioMgr.FindRsrc("USB?*::INSTR")
@@ -229,6 +230,7 @@ Public Class frmMain
         ' i never changes, so the loop ends only through Exit While or an error.
         Dim i As Integer = 1
         On Error GoTo err_ex
+        Close_instrument_session()
         instrument = New Ivi.Visa.Interop.FormattedIO488
         If ListBox_DUT.Text <> "" Then
             DUT_selection_info = ListBox_DUT.Text
@@ -344,6 +346,7 @@ err_ex:
         If m.Msg = &H219 Then
             If DUT_selection_info <> "" Then
                 If CB_BootloaderMode.Checked = False Then
+                    Close_instrument_session()
                     ioMgr = New Ivi.Visa.Interop.ResourceManager
                     instrument = New Ivi.Visa.Interop.FormattedIO488
                     Dim viName = ioMgr.FindRsrc("USB?*::INSTR")
@@ -371,8 +374,8 @@ err_ex:
                         Next
                     Next
                     If isUSB = True Then
-                        ' instrument was replaced by a new object above, so the session has to be
-                        ' reopened before later writes.
+                        ' The session was closed and instrument replaced by a new object above, so
+                        ' the session has to be reopened before later writes.
                         instrument.IO = ioMgr.Open(DUT_selection_info, Ivi.Visa.Interop.AccessMode.NO_LOCK, 2000)
                         instrument.IO.Timeout = 10000
                     Else
@@ -402,6 +405,17 @@ err_ex:
         Setup.RunConsoleProgram(Setup.ConsoleProgramLocation, "SYST_CHECK")
         If InStr(UCase(latest_info), UCase("True"), CompareMethod.Text) > 0 Then system_check_ready_status = True
         Comm_Btn_Ctrl(True)
+    End Sub
+
+    ''' <summary>
+    ''' Closes the session that instrument holds before instrument is replaced. A session that is
+    ''' already closed, or none, is let be.
+    ''' </summary>
+    Private Sub Close_instrument_session()
+        Try
+            If instrument IsNot Nothing AndAlso instrument.IO IsNot Nothing Then instrument.IO.Close()
+        Catch
+        End Try
     End Sub
 
     ''' <summary>

@@ -95,8 +95,14 @@ Public Class ApplicationModeTests
     Public Sub A_device_change_keeps_a_present_unit_and_clears_a_gone_one()
         Dim device_change = Message.Create(IntPtr.Zero, &H219, IntPtr.Zero, IntPtr.Zero)
         f.SelectUnit(Flash_unit)
+        f.UnitLog.GetStringBuilder().Clear()
         f.Run(f.Main, "WndProc", device_change)
         Assert.Equal(Flash_unit, DUT_selection_info)
+        ' The session held open for the selected unit is closed when a device change, another selection or Find replaces it.
+        f.Ui(Sub() f.Main.ListBox_DUT.SelectedItem = Eeprom_unit)
+        f.SelectUnit(Flash_unit)
+        Dim count = Function(word As String) f.UnitLog.ToString().Split({word}, StringSplitOptions.None).Length
+        Assert.Equal(count(" opened"), count(" closed"))
         f.SetBench(Units(1))
         f.Run(f.Main, "WndProc", device_change)
         Assert.Equal("", DUT_selection_info)

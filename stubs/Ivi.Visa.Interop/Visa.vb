@@ -1,7 +1,7 @@
 ' Stand-in for the VISA COM library (Ivi.Visa.Interop), which can't be had here, and for the USBTMC
 ' units behind it: only the members the program calls. The units are simulated from the bench (Bench.vb),
-' read anew at each call, so a unit taken off the bench is gone; every command a unit receives is
-' written to standard error.
+' read anew at each call, so a unit taken off the bench is gone; every command a unit receives, and each
+' session opened and closed, is written to standard error.
 Imports System.Runtime.InteropServices
 
 Public Enum AccessMode
@@ -18,6 +18,7 @@ Public Class ResourceManager
     Public Function Open(resource_name As String, Optional mode As AccessMode = AccessMode.NO_LOCK,
                          Optional open_timeout As Integer = 2000, Optional option_string As String = "") As Session
         If Bench.Unit(resource_name) Is Nothing Then Throw New COMException("VI_ERROR_RSRC_NFOUND: " & resource_name & " is not present.")
+        Console.Error.WriteLine(resource_name & " opened")
         Return New Session(resource_name)
     End Function
 End Class
@@ -37,6 +38,7 @@ End Class
 ''' <summary>A session with one simulated unit: it answers the queries that the program sends.</summary>
 Public Class Session
     Private ReadOnly errors As New Queue(Of String), replies As New Queue(Of String)
+    Private closed As Boolean
 
     Public ReadOnly Property ResourceName As String
     Public Property Timeout As Integer = 2000
@@ -64,5 +66,7 @@ Public Class Session
     End Function
 
     Public Sub Close()
+        If Not closed Then Console.Error.WriteLine(ResourceName & " closed")
+        closed = True
     End Sub
 End Class
