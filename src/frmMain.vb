@@ -3,10 +3,9 @@ Public Class frmMain
     Private instrument As Ivi.Visa.Interop.FormattedIO488
 
     Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Dim user As Object = System.Security.Principal.WindowsIdentity.GetCurrent()
-        Dim principal As Object = New System.Security.Principal.WindowsPrincipal(user)
+        Dim user = System.Security.Principal.WindowsIdentity.GetCurrent()
+        Dim principal As New System.Security.Principal.WindowsPrincipal(user)
         Dim IsAdmin As Boolean = principal.IsInRole(System.Security.Principal.WindowsBuiltInRole.Administrator)
-        IsAdmin = principal.IsInRole(System.Security.Principal.WindowsBuiltInRole.Administrator)
         Dim FX3_container As String = Trim(System.Environment.GetEnvironmentVariable("FX3_INSTALL_PATH"))
         ' The environment variable is accepted only if it contains the default path
         ' (case-insensitive). Otherwise the default is used. The user-level variable is rewritten
