@@ -83,8 +83,6 @@ Public Class frmMain
     End Sub
 
     Private Sub Upgrade_Common_Algorithm(file_loc As String)
-        Const Console_Lenght = 512
-        Dim i As Integer = 0
         ' This is a case-sensitive match anywhere in the path, not only at its end.
         If InStr(file_loc, ".img") > 0 Then
             ' From here on, errors are skipped. If the "diag:variable? 99" query fails or returns
@@ -133,13 +131,10 @@ Public Class frmMain
                 programming_time_ready = False
                 exit_immediate = False
                 delay_cosmetic = 1
-                Dim tC As List(Of Action) = New List(Of Action)
-                tC.Add(AddressOf ThreadProcSafe)
-                tC.Add(AddressOf Run_cyfwprog)
                 ' Both actions run at the same time, and the call returns only when both have
                 ' finished. Run_cyfwprog sets exit_immediate on failure. The progress loop in
                 ' ThreadProcSafe checks that flag once per step and stops.
-                Parallel.Invoke(tC.ToArray)
+                Parallel.Invoke(AddressOf ThreadProcSafe, AddressOf Run_cyfwprog)
 
                 Setup.Common_Update(latest_info2)
                 Setup.RunConsoleProgram(Setup.ConsoleProgramLocation, "BL_STATUS?")
