@@ -221,8 +221,6 @@ Public Class frmMain
     End Sub
 
     Private Sub ListBox_DUT_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ListBox_DUT.SelectedIndexChanged
-        ' i never changes, so the loop ends only through Exit While or an error.
-        Dim i As Integer = 1
         On Error GoTo err_ex
         Close_instrument_session()
         instrument = New Ivi.Visa.Interop.FormattedIO488
@@ -237,7 +235,7 @@ Public Class frmMain
                 ' This drains the unit's error queue. The loop ends on a "No error" reply after
                 ' its first character, or on an empty reply. A read timeout (10000 ms) jumps to
                 ' err_ex.
-                While i = 1
+                While True
                     instrument.WriteString("syst:err?", True)
                     latest_dut_info = instrument.ReadString()
                     If InStr(latest_dut_info, "No error") > 1 Or latest_dut_info = Nothing Or latest_dut_info = "" Then Exit While
