@@ -292,27 +292,27 @@ err_ex:
         Dim name As String = Mid(vb_sub_title, 1, vb_sub_title.Length - 2)
         Dim commonFileStream As New System.IO.FileStream(fileloc, System.IO.FileMode.Open, System.IO.FileAccess.Read)
         Dim commonFileSize As Integer = commonFileStream.Length
-        Dim commonFileReader(commonFileSize - 1) As Byte
-        commonFileStream.Read(commonFileReader, 0, commonFileSize)
+        Dim commonFileBytes(commonFileSize - 1) As Byte
+        commonFileStream.Read(commonFileBytes, 0, commonFileSize)
         commonFileStream.Close()
         If My.Computer.FileSystem.FileExists(file_loc) Then CloseTxt(filename)
-        Dim A = commonFileSize
+        Dim bytes_to_write = commonFileSize
         FileOpen(2, file_loc, OpenMode.Output)
         PrintLine(2, "Public Sub " & vb_sub_title)
         line_input = "ReDim " & name & "_storage(0 To " & CInt(Math.Ceiling(commonFileSize / cascaded_byte_size)) - 1 & ")"
         PrintLine(2, line_input)
         For i = 0 To CInt(Math.Ceiling(commonFileSize / cascaded_byte_size)) - 1
             line_input = ""
-            If A Then
-                For j = 0 To Math.Min(cascaded_byte_size - 1, A - 1)
-                    line_input &= commonFileReader(i * cascaded_byte_size + j) & ","
+            If bytes_to_write > 0 Then
+                For j = 0 To Math.Min(cascaded_byte_size - 1, bytes_to_write - 1)
+                    line_input &= commonFileBytes(i * cascaded_byte_size + j) & ","
                 Next
                 ' Removes the trailing comma.
                 line_input = Mid(line_input, 1, line_input.Length - 1)
                 line_input = name & "_storage(" & i & ")" & " = " & dq_str(line_input)
                 PrintLine(2, line_input)
                 ' Decreases the count of bytes still to write by the size of this chunk.
-                A -= +Math.Min(cascaded_byte_size, A)
+                bytes_to_write -= Math.Min(cascaded_byte_size, bytes_to_write)
             End If
         Next
         PrintLine(2, "End Sub")
