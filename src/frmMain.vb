@@ -331,7 +331,7 @@ err_ex:
     End Sub
 
     Protected Overrides Sub WndProc(ByRef m As Message)
-        Dim isUSB = False
+        Dim DUT_present = False
         ' &H219 is WM_DEVICECHANGE. When a unit is selected in application mode, every device
         ' change rescans the bus. The unit is reopened if it is still present; otherwise the
         ' selection is cleared.
@@ -352,7 +352,7 @@ err_ex:
                                     Active_Loc = instrument.IO.ResourceName
                                     If Active_Loc <> "" Then
                                         If Active_Loc = DUT_selection_info Then
-                                            isUSB = True
+                                            DUT_present = True
                                             instrument.IO.Close()
                                             ' This leaves only the inner PID loop. The outer loop
                                             ' keeps scanning the remaining resources.
@@ -365,7 +365,7 @@ err_ex:
                             End If
                         Next
                     Next
-                    If isUSB = True Then
+                    If DUT_present = True Then
                         ' The session was closed and instrument replaced by a new object above, so
                         ' the session has to be reopened before later writes.
                         instrument.IO = ioMgr.Open(DUT_selection_info, Ivi.Visa.Interop.AccessMode.NO_LOCK, 2000)
