@@ -6,8 +6,6 @@ Public Class frmBootloader
             frmMain.Visible = True
             frmMain.lbl_update.ScrollToCaret()
             frmMain.Cmd_FindDUT.Select()
-        Else
-
         End If
     End Sub
 
