@@ -10,10 +10,6 @@ Public Class ApplicationModeTests
         f.UnitLog.GetStringBuilder().Clear()
     End Sub
 
-    Private Function Listed() As String()
-        Return f.Ui(Function() f.Main.ListBox_DUT.Items.Cast(Of String)().ToArray())
-    End Function
-
     <Fact>
     Public Sub Start_shows_the_revisions_and_Find_lists_the_known_units()
         Dim version = FileVersionInfo.GetVersionInfo(Application.ExecutablePath)
@@ -21,14 +17,14 @@ Public Class ApplicationModeTests
         Assert.Equal("Rev: " & version.FileVersion, f.Ui(Function() f.Main.lbl_rev.Text))
         Assert.StartsWith("Console revision: ", f.StartLog)
         f.Ui(Sub() f.Main.Cmd_FindDUT.PerformClick())
-        Assert.Equal({Flash_unit, Eeprom_unit}, Listed())
+        Assert.Equal({Flash_unit, Eeprom_unit}, f.Listed())
     End Sub
 
     <Fact>
     Public Sub Find_skips_a_unit_whose_product_ID_is_unknown()
         f.SetBench(Units(2))
         f.Ui(Sub() f.Main.Cmd_FindDUT.PerformClick())
-        Assert.Empty(Listed())
+        Assert.Empty(f.Listed())
         Assert.True(f.Ui(Function() f.Main.CB_BootloaderMode.Enabled))
     End Sub
 
@@ -49,7 +45,7 @@ Public Class ApplicationModeTests
         Assert.True(f.Ui(Function() f.Main.Cmd_Upgrade.Enabled))
         f.SetBench(Units(0))
         f.Ui(Sub() f.Main.ListBox_DUT.SelectedItem = Eeprom_unit)
-        Assert.Equal({Flash_unit}, Listed())
+        Assert.Equal({Flash_unit}, f.Listed())
         Assert.False(DUT_select)
     End Sub
 
@@ -106,6 +102,6 @@ Public Class ApplicationModeTests
         f.SetBench(Units(1))
         f.Run(f.Main, "WndProc", device_change)
         Assert.Equal("", DUT_selection_info)
-        Assert.Equal({Eeprom_unit}, Listed())
+        Assert.Equal({Eeprom_unit}, f.Listed())
     End Sub
 End Class

@@ -26,7 +26,7 @@ Public Class BootloaderModeTests
         Assert.Equal("Do not connect more than 1 device in bootloader mode!" & vbNewLine, f.Log())
         Assert.Equal("Load", f.Ui(Function() f.Main.Cmd_Upgrade.Text))
         SelectBootDevice()
-        Assert.Equal({Boot_device}, f.Ui(Function() f.Main.ListBox_DUT.Items.Cast(Of String)().ToArray()))
+        Assert.Equal({Boot_device}, f.Listed())
         Assert.True(f.Ui(Function() f.Main.Cmd_Upgrade.Enabled))
         f.SetBench(ProgramFixture.Units)
         f.Ui(Sub() f.Main.Cmd_FindDUT.PerformClick())

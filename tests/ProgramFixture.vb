@@ -63,6 +63,11 @@ Public Class ProgramFixture
         Return Ui(Function() Main.lbl_update.Text)
     End Function
 
+    ''' <summary>The entries of the main window's unit list.</summary>
+    Public Function Listed() As String()
+        Return Ui(Function() Main.ListBox_DUT.Items.Cast(Of String)().ToArray())
+    End Function
+
     ''' <summary>The bootloader window that the UI thread shows.</summary>
     Public Function Bootloader() As frmBootloader
         Return Ui(Function() Application.OpenForms.OfType(Of frmBootloader)().FirstOrDefault())
